@@ -281,7 +281,7 @@ Public Class AddIn
     ''' Wow6432Node Planit. Because getECpath takes the first match, earlier roots win when a
     ''' version label repeats.
     ''' </summary>
-    Private Sub SearchEdgecam()
+    Friend Sub SearchEdgecam()
         Dim RegistryData() As String
         Dim entry As String
         Dim subK1 As RegistryKey = Nothing
