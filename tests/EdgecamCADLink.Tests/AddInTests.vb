@@ -110,11 +110,11 @@ Public Class AddInTests
 
     <Fact>
     Public Sub Enabling_EachCommandOnlyWhileAWindowIsOpen()
-        Dim window As Window = window.ActiveWindow
+        Dim open As Window = Window.ActiveWindow
         For Each name As String In {OpenEC, SaveAs, Config, Info}
-            window.ActiveWindow = Nothing
+            Window.ActiveWindow = Nothing
             Assert.False(Command.GetCommand(name).Update())
-            window.ActiveWindow = window
+            Window.ActiveWindow = open
             Assert.True(Command.GetCommand(name).Update())
         Next
     End Sub
