@@ -225,8 +225,8 @@ Public Class AddIn
             window.Document.Save()
         End If
         ' SaveAsSat must run before the next line, because it sets fileext. If the export
-        ' fails or the configured format matches no case, fileext keeps whatever value it had
-        ' before.
+        ' fails or the configured format matches no case, fileext stays empty and nothing
+        ' is opened.
         SaveAsSat(Window.ActiveWindow)
         ' Every "scdoc" in the path is replaced by the exported extension, e.g.
         ' "D:\parts\bracket.scdoc" with fileext "stp" gives "D:\parts\bracket.stp". This
@@ -263,13 +263,15 @@ Public Class AddIn
         Do While InStr(stempfad, "\\") > 0
             stempfad = Replace(stempfad, "\\", "\")
         Loop
+        If fileext = "" Then Exit Sub
         Dim launchstr As String
         ' Both the program and the file are quoted so paths with spaces stay single arguments.
         launchstr = """" & stempfad & """ """ & ECFILE & """"
         Try
-            ' A failed launch is ignored without any message to the user.
+            ' A failed launch is shown to the user.
             Call Shell(launchstr, AppWinStyle.MaximizedFocus)
         Catch ex As Exception
+            MsgBox(ex.Message, vbCritical)
         End Try
     End Sub
 #End Region
@@ -548,29 +550,31 @@ Public Class AddIn
         sCADLinkFormat = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\Spaceclaim", "CadLinkFormat", Nothing)
 
         ' Each case string must equal the stored CadLinkFormat text exactly. Any other value
-        ' exports nothing and leaves fileext unchanged.
+        ' exports nothing and leaves fileext empty.
+        fileext = ""
         Select Case sCADLinkFormat
             Case "ACIS (*.sat)"
                 Try
-                    window.Document.Export(SpaceClaim.Api.V4.DocumentExportFormat.SAT, window.Document.Path, AcisVersion.Version_17_0)
-                    ' Set only after Export returns, so a swallowed InvalidOperationException
-                    ' never records an extension for a file that was not written.
+                    window.Document.Export(SpaceClaim.Api.V4.DocumentExportFormat.SAT, IO.Path.ChangeExtension(window.Document.Path, "sat"), AcisVersion.Version_17_0)
+                    ' Set only after Export returns, so a failed export never records an
+                    ' extension for a file that was not written.
                     fileext = "sat"
                 Catch ex As InvalidOperationException
+                    MsgBox(ex.Message, vbCritical)
                 End Try
             Case "Step (*.stp)"
                 Try
-                    window.Document.Export(SpaceClaim.Api.V4.DocumentExportFormat.STEP, window.Document.Path, acversion)
+                    window.Document.Export(SpaceClaim.Api.V4.DocumentExportFormat.STEP, IO.Path.ChangeExtension(window.Document.Path, "stp"), acversion)
                     fileext = "stp"
                 Catch ex As InvalidOperationException
-                    'do nothing
+                    MsgBox(ex.Message, vbCritical)
                 End Try
             Case "Parasolid (*.X_T)"
                 Try
-                    window.Document.Export(SpaceClaim.Api.V4.DocumentExportFormat.Parasolid, window.Document.Path, acversion)
+                    window.Document.Export(SpaceClaim.Api.V4.DocumentExportFormat.Parasolid, IO.Path.ChangeExtension(window.Document.Path, "X_T"), acversion)
                     fileext = "X_T"
                 Catch ex As InvalidOperationException
-                    'do nothing
+                    MsgBox(ex.Message, vbCritical)
                 End Try
             ' For the native format the document is only saved, so fileext "scdoc" makes
             ' OpenEC open the document path itself.
@@ -579,7 +583,7 @@ Public Class AddIn
                     window.Document.Save()
                     fileext = "scdoc"
                 Catch ex As InvalidOperationException
-                    'do nothing
+                    MsgBox(ex.Message, vbCritical)
                 End Try
         End Select
     End Sub

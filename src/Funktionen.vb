@@ -2,10 +2,10 @@ Imports System.Windows.Forms
 
 Module Funktionen
 
-    Public Declare Function GetThreadLocale Lib "kernel32" () As Long
-    Public Declare Function GetSystemDefaultLCID Lib "kernel32" () As Long
+    Public Declare Function GetThreadLocale Lib "kernel32" () As Integer
+    Public Declare Function GetSystemDefaultLCID Lib "kernel32" () As Integer
     Public Declare Function GetLocaleInfo Lib "kernel32" Alias "GetLocaleInfoA" (ByVal Locale _
-    As Long, ByVal LCType As Long, ByVal lpLCData As String, ByVal cchData As Long) As Long
+    As Integer, ByVal LCType As Integer, ByVal lpLCData As String, ByVal cchData As Integer) As Integer
 
     Public lastVer As String = ""
     Public country As Integer = 1031

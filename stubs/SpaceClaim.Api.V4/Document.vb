@@ -38,12 +38,11 @@ Namespace SpaceClaim.Api.V4
             File.WriteAllText(Path, "SpaceClaim document " & IO.Path.GetFileName(Path) & Environment.NewLine)
         End Sub
 
-        ''' <summary>Writes the export beside path, under the same name with the format's extension.</summary>
+        ''' <summary>Writes the export at path.</summary>
         Public Sub Export(format As DocumentExportFormat, path As String, version As AcisVersion?)
-            Dim extension As String = {"sat", "stp", "X_T"}(format)
             Dim line As String = format.ToString() & " export of " & IO.Path.GetFileName(Me.Path)
             If version.HasValue Then line &= ", ACIS " & version.Value.ToString()
-            File.WriteAllText(IO.Path.ChangeExtension(path, extension), line & Environment.NewLine)
+            File.WriteAllText(path, line & Environment.NewLine)
         End Sub
     End Class
 

@@ -184,6 +184,7 @@ Public Class AddInTests
             Store("CadLinkFormat", format(0))
             Assert.Empty(Run(SaveAs))
             Assert.Equal(format(1), addIn.fileext)
+            If format(1) <> "scdoc" Then Assert.Equal("part", File.ReadAllText(part))
             Assert.Equal(format(2), File.ReadLines(Path.Combine(folder, "part." & format(1))).First())
         Next
     End Sub
