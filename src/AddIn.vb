@@ -138,7 +138,6 @@ Public Class AddIn
     End Sub
     Public Sub EdgecamCADLink_Config_Updating(sender As Object, e As EventArgs)
         Dim command As Command = CType(sender, Command)
-        Dim window As Window = Window.ActiveWindow
         ' Executing handlers use Window.ActiveWindow without a null check. They rely on this
         ' keeping the command disabled when no window is open.
         command.IsEnabled = Window.ActiveWindow IsNot Nothing
@@ -169,7 +168,6 @@ Public Class AddIn
     End Sub
     Public Sub EdgecamCADLink_Info_Updating(sender As Object, e As EventArgs)
         Dim command As Command = CType(sender, Command)
-        Dim window As Window = Window.ActiveWindow
         command.IsEnabled = Window.ActiveWindow IsNot Nothing
     End Sub
     Public Sub EdgecamCADLink_Info_Executing(sender As Object, e As EventArgs)
@@ -198,7 +196,6 @@ Public Class AddIn
     End Sub
     Public Sub EdgecamCADLink_OpenEC_Updating(sender As Object, e As EventArgs)
         Dim command As Command = CType(sender, Command)
-        Dim window As Window = Window.ActiveWindow
         command.IsEnabled = Window.ActiveWindow IsNot Nothing
     End Sub
     Public Sub EdgecamCADLink_OpenEC_Executing(sender As Object, e As EventArgs)
@@ -347,8 +344,6 @@ Public Class AddIn
             End If
         End If
 
-        Dim MyECPath As String
-        MyECPath = ""
         Dim k As Integer, PMx As Integer
         k = 0
         If etchExistsNew Then
@@ -507,7 +502,6 @@ Public Class AddIn
     End Sub
     Public Sub EdgecamCADLink_SaveAs_Updating(sender As Object, e As EventArgs)
         Dim command As Command = CType(sender, Command)
-        Dim window As Window = Window.ActiveWindow
         command.IsEnabled = Window.ActiveWindow IsNot Nothing
     End Sub
     Public Sub EdgecamCADLink_SaveAs_Executing(sender As Object, e As EventArgs)
