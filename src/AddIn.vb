@@ -228,7 +228,7 @@ Public Class AddIn
         ' Every "scdoc" in the path is replaced by the exported extension, e.g.
         ' "D:\parts\bracket.scdoc" with fileext "stp" gives "D:\parts\bracket.stp". This
         ' assumes the export sits beside the document under the same name.
-        ECFILE = window.Document.Path.ToString().Replace("scdoc", fileext) '  filename Ohne Extension
+        ECFILE = window.Document.Path.Replace("scdoc", fileext) '  filename Ohne Extension
         stempfad = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Planit\Edgecam\2011.20\Installation", "", Nothing)
         If stempfad = "" Then
             stempfad = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\wow6432node\Planit\Edgecam\2011.20\Installation", "", Nothing)
